@@ -141,6 +141,7 @@ Public Class offlineRegForm
             Finally
                 dlgSave.Dispose()
                 dlgSave = Nothing
+                Me.Enabled = True
                 Me.Close()
             End Try
         Else
