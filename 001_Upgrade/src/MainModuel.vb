@@ -309,7 +309,7 @@ Module MainModuel
 
     Public Sub versionCopy()
         Try
-            renameOld("", "version.xml")
+            renameOld("xml\", "version.xml")
             My.Computer.FileSystem.CopyFile(appP & "\tmp\version.xml", appP & "\xml\version.xml", True)
             WriteLog("A 'version.xml' fájl frissítése sikeres volt.")
         Catch err As Exception
