@@ -1,0 +1,79 @@
+Imports System.IO
+Imports Xunit
+
+''' <summary>
+''' The updater's jobs through MainModuel, with appP and serverPath set as MainFrm_Shown sets them,
+''' in a temporary application folder and against an update server on 127.0.0.1.
+''' </summary>
+Public Class UpgradeTests
+    Implements IDisposable
+
+    Private ReadOnly dir As String = Path.Combine(Path.GetTempPath(), "upgrade-" & Guid.NewGuid().ToString("N"))
+    Private ReadOnly server As New LoopbackServer(AddressOf updateServer)
+
+    Public Sub New()
+        Directory.CreateDirectory(Path.Combine(dir, "xml"))
+        Directory.CreateDirectory(Path.Combine(dir, "tmp"))
+        File.WriteAllText(Path.Combine(dir, "xml", "server.xml"), "<server>" & server.Url & "</server>")
+        appP = dir
+        loadServerPath()
+    End Sub
+
+    Private Function updateServer(ByVal target As String) As String
+        Select Case target
+            Case "/reg_aszisztens/version.xml"
+                Return "<version><major>1</major><minor>1</minor></version>"
+            Case "/reg_aszisztens/upgrade.xml"
+                Return "<upgrade><file><name>a.txt</name><path></path></file><file><name>b.txt</name><path>doc/</path></file></upgrade>"
+        End Select
+        Return Nothing
+    End Function
+
+    Private Sub writeVersion(ByVal file As String, ByVal minor As Integer)
+        System.IO.File.WriteAllText(Path.Combine(dir, "xml", file), "<version><major>1</major><minor>" & minor & "</minor></version>")
+    End Sub
+
+    <Fact>
+    Public Sub VersionCheck_NewerServerVersionComparesHigher()
+        loadLocalVer()
+        downloadServerVer()
+        loadServerVer()
+        Assert.True(serverVer > localVer)
+    End Sub
+
+    <Fact>
+    Public Sub UpdateInstall_PlacesFilesUnderTheirPathsAndKeepsTheOldOnes()
+        File.WriteAllText(Path.Combine(dir, "a.txt"), "régi")
+        writeVersion("version.xml", 0)
+        downloadServerVer()
+        downloadFileList()
+        loadFileList()
+        Assert.True(fileProc)
+        File.WriteAllText(Path.Combine(dir, "tmp", "a.txt"), "új a")
+        File.WriteAllText(Path.Combine(dir, "tmp", "b.txt"), "új b")
+
+        copyFiles()
+        versionCopy()
+
+        Assert.True(fileProc)
+        Assert.Equal("új a", File.ReadAllText(Path.Combine(dir, "a.txt")))
+        Assert.Equal("régi", File.ReadAllText(Path.Combine(dir, "a.txt.old")))
+        Assert.Equal("új b", File.ReadAllText(Path.Combine(dir, "doc", "b.txt")))
+        Assert.Contains("<minor>1</minor>", File.ReadAllText(Path.Combine(dir, "xml", "version.xml")))
+        Assert.Contains("<minor>0</minor>", File.ReadAllText(Path.Combine(dir, "xml", "version.xml.old")))
+    End Sub
+
+    <Fact>
+    Public Sub LocalVersion_MissingFileCountsAsOnePointZero()
+        loadLocalVer()
+        Dim missing As Double = localVer
+        writeVersion("version.xml", 0)
+        loadLocalVer()
+        Assert.Equal(localVer, missing)
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        server.Dispose()
+        Directory.Delete(dir, True)
+    End Sub
+End Class
