@@ -29,8 +29,8 @@ Public Class UpgradeTests
         Return Nothing
     End Function
 
-    Private Sub writeVersion(ByVal file As String, ByVal minor As Integer)
-        System.IO.File.WriteAllText(Path.Combine(dir, "xml", file), "<version><major>1</major><minor>" & minor & "</minor></version>")
+    Private Sub writeVersion(ByVal minor As Integer)
+        File.WriteAllText(Path.Combine(dir, "xml", "version.xml"), "<version><major>1</major><minor>" & minor & "</minor></version>")
     End Sub
 
     <Fact>
@@ -44,7 +44,7 @@ Public Class UpgradeTests
     <Fact>
     Public Sub UpdateInstall_PlacesFilesUnderTheirPathsAndKeepsTheOldOnes()
         File.WriteAllText(Path.Combine(dir, "a.txt"), "régi")
-        writeVersion("version.xml", 0)
+        writeVersion(0)
         downloadServerVer()
         downloadFileList()
         loadFileList()
@@ -67,7 +67,7 @@ Public Class UpgradeTests
     Public Sub LocalVersion_MissingFileCountsAsOnePointZero()
         loadLocalVer()
         Dim missing As Double = localVer
-        writeVersion("version.xml", 0)
+        writeVersion(0)
         loadLocalVer()
         Assert.Equal(localVer, missing)
     End Sub
