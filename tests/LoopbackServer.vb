@@ -40,8 +40,8 @@ Friend Class LoopbackServer
                     stream.Write(data, 0, data.Length)
                 End Using
             Loop
-        Catch ex As SocketException
-        Catch ex As ObjectDisposedException
+        Catch ex As Exception
+            ' Dispose stops the listener, also before the first AcceptTcpClient; the thread ends then
         End Try
     End Sub
 
