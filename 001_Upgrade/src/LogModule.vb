@@ -22,16 +22,17 @@ Module LogModule
             End If
             streamWriter = New StreamWriter(fileStream)
         Catch ex As Exception
-
+            streamWriter = Nothing
         End Try
     End Sub
 
     ''' <summary>
     ''' Reopens and closes the file for every entry, so each line is on disk as soon as this
-    ''' returns.
+    ''' returns; an entry is dropped when the file can't be opened.
     ''' </summary>
     Sub WriteLog(strComments As String)
         OpenFile()
+        If streamWriter Is Nothing Then Exit Sub
         streamWriter.WriteLine(Now.ToString & ": " & strComments)
         CloseFile()
     End Sub

@@ -72,6 +72,17 @@ Public Class UpgradeTests
         Assert.Equal(localVer, missing)
     End Sub
 
+    <Fact>
+    Public Sub Log_LockedFileDropsOnlyThatEntry()
+        Dim logFile As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "log", "upgrade.log")
+        WriteLog("zárolás előtt")
+        Using File.Open(logFile, FileMode.Open, FileAccess.Read, FileShare.None)
+            WriteLog("zárolva")
+        End Using
+        WriteLog("zárolás után")
+        Assert.EndsWith(": zárolás után" & Environment.NewLine, File.ReadAllText(logFile))
+    End Sub
+
     Public Sub Dispose() Implements IDisposable.Dispose
         server.Dispose()
         Directory.Delete(dir, True)
