@@ -332,6 +332,12 @@ Module MainModuel
     End Sub
 
     Private Sub client_DownloadCompleted(ByVal sender As Object, ByVal e As AsyncCompletedEventArgs)
+        If e.Error IsNot Nothing OrElse e.Cancelled Then
+            WriteLog("Hiba! Sikertelen volt a következő fájl letöltése: " & fileList(actFileIndex))
+            If e.Error IsNot Nothing Then WriteLog("Hiba! " & e.Error.Message)
+            MsgBox("Sikertelen volt a(z) '" & fileList(actFileIndex) & "' fájl letöltése.", vbCritical, "Hiba!")
+            runProcess()
+        End If
         WriteLog("A(z) '" & fileList(actFileIndex) & "' fájl letöltése befejeződött.")
 
         If actFileIndex < fileList.Length - 1 Then

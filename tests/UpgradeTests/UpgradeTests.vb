@@ -3,7 +3,8 @@ Imports Xunit
 
 ''' <summary>
 ''' The updater's jobs through MainModuel, with appP and serverPath set as MainFrm_Shown sets them,
-''' in a temporary application folder and against an update server on 127.0.0.1.
+''' in a temporary application folder and against an update server on 127.0.0.1; a failed download
+''' through upgrade.exe itself, in a folder of its own.
 ''' </summary>
 Public Class UpgradeTests
     Implements IDisposable
@@ -61,6 +62,31 @@ Public Class UpgradeTests
         Assert.Equal("új b", File.ReadAllText(Path.Combine(dir, "doc", "b.txt")))
         Assert.Contains("<minor>1</minor>", File.ReadAllText(Path.Combine(dir, "xml", "version.xml")))
         Assert.Contains("<minor>0</minor>", File.ReadAllText(Path.Combine(dir, "xml", "version.xml.old")))
+    End Sub
+
+    <Fact>
+    Public Sub UpdateInstall_FailedDownloadInstallsNothingAndStartsTheProgram()
+        ' upgrade.exe itself in an application folder of its own; the server has neither listed
+        ' file, and each of its dialogs is answered with Enter (Yes, OK) through xdotool
+        Dim app As String = Path.Combine(dir, "app")
+        Directory.CreateDirectory(Path.Combine(app, "xml"))
+        File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "upgrade.exe"), Path.Combine(app, "upgrade.exe"))
+        File.Copy(Path.Combine(dir, "xml", "server.xml"), Path.Combine(app, "xml", "server.xml"))
+        File.WriteAllText(Path.Combine(app, "xml", "data.xml"), "<data><exeFileName>start.sh</exeFileName></data>")
+        File.WriteAllText(Path.Combine(app, "start.sh"), "#!/bin/sh" & vbLf & "touch ""$(dirname ""$0"")/started""" & vbLf)
+        Process.Start("chmod", "+x " & Path.Combine(app, "start.sh")).WaitForExit()
+
+        Using upgrade As Process = Process.Start(New ProcessStartInfo("mono", "upgrade.exe") With {.WorkingDirectory = app, .UseShellExecute = False})
+            Dim deadline As Date = Now.AddSeconds(60)
+            Do Until upgrade.WaitForExit(500) OrElse Now > deadline
+                Process.Start("xdotool", "key Return").WaitForExit()
+            Loop
+            If Not upgrade.HasExited Then upgrade.Kill()
+        End Using
+
+        Assert.True(File.Exists(Path.Combine(app, "started")))
+        Assert.False(File.Exists(Path.Combine(app, "a.txt")))
+        Assert.False(File.Exists(Path.Combine(app, "xml", "version.xml")))
     End Sub
 
     <Fact>
