@@ -74,7 +74,7 @@ Module MainModuel
                 minor = "0"
             End If
 
-            localVer = major.ToString & "," & minor.ToString
+            localVer = major * 1000 + minor
         Catch err As Exception
             MsgBox(err.Message, vbCritical, "Programhiba...")
             WriteLog("Hiba! " & err.Message)
@@ -93,7 +93,7 @@ Module MainModuel
                 major = xmlDok.FirstChild("major").InnerText
                 minor = xmlDok.FirstChild("minor").InnerText
 
-                serverVer = major.ToString & "," & minor.ToString
+                serverVer = major * 1000 + minor
                 WriteLog("Az 'tmp\version.xml' fájl betöltve.")
                 WriteLog("Verzió a szerveren: " & major.ToString & "." & minor.ToString)
             Else

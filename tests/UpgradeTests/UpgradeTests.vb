@@ -30,8 +30,8 @@ Public Class UpgradeTests
         Return Nothing
     End Function
 
-    Private Sub writeVersion(ByVal minor As Integer)
-        File.WriteAllText(Path.Combine(dir, "xml", "version.xml"), "<version><major>1</major><minor>" & minor & "</minor></version>")
+    Private Sub writeVersion(ByVal folder As String, ByVal major As Integer, ByVal minor As Integer)
+        File.WriteAllText(Path.Combine(dir, folder, "version.xml"), "<version><major>" & major & "</major><minor>" & minor & "</minor></version>")
     End Sub
 
     <Fact>
@@ -43,9 +43,21 @@ Public Class UpgradeTests
     End Sub
 
     <Fact>
+    Public Sub VersionCheck_ComparesMajorThenMinorAsNumbers()
+        ' 1.10 follows 1.9, and 2.0 follows 1.10, whatever the culture's decimal separator
+        For Each v As Integer() In {New Integer() {1, 9, 1, 10}, New Integer() {1, 10, 2, 0}}
+            writeVersion("xml", v(0), v(1))
+            writeVersion("tmp", v(2), v(3))
+            loadLocalVer()
+            loadServerVer()
+            Assert.True(serverVer > localVer, String.Join(".", v))
+        Next
+    End Sub
+
+    <Fact>
     Public Sub UpdateInstall_PlacesFilesUnderTheirPathsAndKeepsTheOldOnes()
         File.WriteAllText(Path.Combine(dir, "a.txt"), "régi")
-        writeVersion(0)
+        writeVersion("xml", 1, 0)
         downloadServerVer()
         downloadFileList()
         loadFileList()
@@ -93,7 +105,7 @@ Public Class UpgradeTests
     Public Sub LocalVersion_MissingFileCountsAsOnePointZero()
         loadLocalVer()
         Dim missing As Double = localVer
-        writeVersion(0)
+        writeVersion("xml", 1, 0)
         loadLocalVer()
         Assert.Equal(localVer, missing)
     End Sub
