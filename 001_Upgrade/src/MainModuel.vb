@@ -123,6 +123,7 @@ Module MainModuel
             Process.Start(appP & "\" & startExe)
             WriteLog("A '" & startExe & "' futtatása.")
             WriteLog("### Az alkalmazás normál módon bezáródik.")
+            End
         End Try
     End Sub
 
