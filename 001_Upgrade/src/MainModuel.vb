@@ -329,7 +329,7 @@ Module MainModuel
         Dim totalBytes As Double = Double.Parse(e.TotalBytesToReceive.ToString())
         Dim percentage As Double = bytesIn / totalBytes * 100
 
-        My.Forms.MainFrm.oneFile.Value = Integer.Parse(Math.Truncate(percentage).ToString())
+        If totalBytes > 0 Then My.Forms.MainFrm.oneFile.Value = Integer.Parse(Math.Truncate(percentage).ToString())
     End Sub
 
     Private Sub client_DownloadCompleted(ByVal sender As Object, ByVal e As AsyncCompletedEventArgs)
