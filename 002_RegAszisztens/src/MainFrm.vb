@@ -353,20 +353,20 @@ Public Class MainFrm
         'Ha nem létezik az upgrade.exe, akkor hibajelzés. Egyébként a run.dat fájl ellenőrzése
         If My.Computer.FileSystem.FileExists(Application.StartupPath & "\upgrade.exe") = False Then
             MsgBox("A program nem találta az 'upgrade.exe' fájlt, ezért az update szolgáltatás nem fog futni!", MsgBoxStyle.Critical, "Hiányzó fájl...")
-        ElseIf My.Computer.FileSystem.FileExists("run.dat") = False Then
+        ElseIf My.Computer.FileSystem.FileExists(Application.StartupPath & "\run.dat") = False Then
             runningFirst = True
-            fileStream = New FileStream("run.dat", FileMode.Create, FileAccess.Write)
+            fileStream = New FileStream(Application.StartupPath & "\run.dat", FileMode.Create, FileAccess.Write)
             streamWriter = New StreamWriter(fileStream)
             streamWriter.WriteLine("!#kjhkJk565S2dSjh")
             streamWriter.Close()
             fileStream.Close()
             Log("### A 'run.dat' fájl kiírva.", False)
-            Process.Start("upgrade.exe")
+            Process.Start(Application.StartupPath & "\upgrade.exe")
             Me.Close()
             Log("### A program kilép.", False)
             End
         Else
-            My.Computer.FileSystem.DeleteFile("run.dat")
+            My.Computer.FileSystem.DeleteFile(Application.StartupPath & "\run.dat")
             Log("### A 'run.dat' fájl törölve.", False)
         End If
         tmpPath = Application.StartupPath & "\TMP"
