@@ -38,12 +38,12 @@ Public Class MainFrm
             Next
             'Ha 64 bites rendszer vizsgálat
             If opSystemIs64 = True Then
-                Me.Text = Me.Text + " - 64bit"
+                If Not Me.Text.EndsWith(" - 64bit") Then Me.Text = Me.Text + " - 64bit"
                 Log("Az OP rendszer 64 bites.", False)
                 regKey = regKey.OpenSubKey("SOFTWARE" & "\Wow6432Node\BRINORIA")
                 'Ha 32 bites rendszer vizsgálat
             Else
-                Me.Text = Me.Text + " - 32bit"
+                If Not Me.Text.EndsWith(" - 32bit") Then Me.Text = Me.Text + " - 32bit"
                 Log("Az OP rendszer 32 bites.", False)
                 regKey = regKey.OpenSubKey("SOFTWARE" & "\BRINORIA")
             End If
