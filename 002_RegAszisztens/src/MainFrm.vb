@@ -32,7 +32,9 @@ Public Class MainFrm
             Dim regKey As RegistryKey = Registry.LocalMachine
             blnResult = False
             Dim regSubkeyNames() As String
-            regSubkeyNames = regKey.OpenSubKey("SOFTWARE").GetSubKeyNames
+            Dim softwareKey As RegistryKey = regKey.OpenSubKey("SOFTWARE")
+            regSubkeyNames = softwareKey.GetSubKeyNames
+            softwareKey.Close()
             For Each regsubKey In regSubkeyNames
                 If regsubKey = "Wow6432Node" Then blnResult = True
             Next
@@ -75,6 +77,7 @@ Public Class MainFrm
                 Else
                     'ha nincs előírt alprogram
                 End If
+                regKey.Close()
             End If
         Catch ex As Exception
             Log("### HIBA: " & ex.Message, False)
