@@ -43,7 +43,7 @@ Public Class OnlineRegForm
       For i = 0 To MainFrm.licenc.Length - 1
         apCodeLabel.Text = MainFrm.licenc(i)._prgApCode
         materialNameLabel.Text = MainFrm.licenc(i)._prgName
-        ProcessGroup.Text = " " + (i + 1).ToString + "/" + MainFrm.countOfReg.ToString + " "
+        ProcessGroup.Text = " " + (i + 1).ToString + "/" + MainFrm.licenc.Length.ToString + " "
         ProgressBar1.Value = i + 1
         ' Forces a repaint, since the loop runs on the UI thread.
         ProgressBar1.Update()
