@@ -152,7 +152,7 @@ Public Class offlineRegForm
 
     Private Function emailaddresscheck(ByVal emailaddress As String) As Boolean
         LogMod.Log("emailaddresscheck()", False)
-        Dim pattern As String = "\w+([-+.']\w+)*@\w+([-.]\w+)*\.\w+([-.]\w+)*"
+        Dim pattern As String = "^\w+([-+.']\w+)*@\w+([-.]\w+)*\.\w+([-.]\w+)*$"
         Dim emailAddressMatch As Match = Regex.Match(emailaddress, pattern)
         If emailAddressMatch.Success Then
             emailaddresscheck = True
