@@ -220,7 +220,7 @@ Module MainModuel
             My.Forms.MainFrm.allFile.Minimum = 0
             My.Forms.MainFrm.allFile.Maximum = fileList.Length - 1
 
-            WriteLog("Az összes letöltendő fájl darabszáma: " & My.Forms.MainFrm.allFile.Maximum.ToString)
+            WriteLog("Az összes letöltendő fájl darabszáma: " & fileList.Length.ToString)
 
             downloadOneFile(actFileIndex)
         Catch err As Exception
