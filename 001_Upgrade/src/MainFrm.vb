@@ -75,8 +75,8 @@ Public Class MainFrm
     End Sub
 
     Private Function getStartExe() As String
-        Dim investNs As XNamespace = XNamespace.Get("")
-        Dim investName As XName = investNs.GetName("exeFileName")
+        Dim emptyNs As XNamespace = XNamespace.Get("")
+        Dim exeFileNameTag As XName = emptyNs.GetName("exeFileName")
 
         Dim currentPath As String = My.Application.Info.DirectoryPath()
         Dim dataPath As String = "xml"
@@ -100,7 +100,7 @@ Public Class MainFrm
         xmlActual.Load(currentPath & "\" & dataPath & "\" & dataFileName)
 
         ' Takes the text of the first root child named exeFileName that has no namespace.
-        exeName = XElement.Parse(xmlActual.InnerXml.ToString).Elements(investName).Value.ToString
+        exeName = XElement.Parse(xmlActual.InnerXml).Elements(exeFileNameTag).Value
 
         WriteLog("Az exe neve: " & exeName)
 
