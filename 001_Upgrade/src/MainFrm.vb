@@ -32,7 +32,7 @@ Public Class MainFrm
                 ' Only a strictly higher server version offers an update; an equal or lower one
                 ' starts the main program directly.
                 If (serverVer > localVer) Then
-                    Dim t As Integer = MsgBox("Elérhető a program frissített verziója a szerveren!" & Chr(13) & "Szeretné elindítani a frissítést?", MsgBoxStyle.YesNo, "Program frissítése elérhető...")
+                    Dim t As Integer = MsgBox("Elérhető a program frissített verziója a szerveren!" & vbCr & "Szeretné elindítani a frissítést?", MsgBoxStyle.YesNo, "Program frissítése elérhető...")
                     If (t = vbYes) Then
                         WriteLog("A frissítést választotta.")
                         Me.Opacity = 100
