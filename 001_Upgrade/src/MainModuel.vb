@@ -98,12 +98,12 @@ Module MainModuel
                 WriteLog("Verzió a szerveren: " & major.ToString & "." & minor.ToString)
             Else
                 WriteLog("Az 'tmp\version.xml' fájl nem található.")
-                serverVer = 0000000000
+                serverVer = 0
             End If
         Catch err As Exception
             WriteLog("Hiba az tmp\version.xml beolvasása közben (" & err.Message & ")")
             WriteLog("Hiba! " & err.Message)
-            serverVer = 0000000000
+            serverVer = 0
         End Try
     End Sub
 
