@@ -325,11 +325,11 @@ Module MainModuel
     End Sub
 
     Private Sub client_ProgressChanged(ByVal sender As Object, ByVal e As DownloadProgressChangedEventArgs)
-        Dim bytesIn As Double = Double.Parse(e.BytesReceived.ToString())
-        Dim totalBytes As Double = Double.Parse(e.TotalBytesToReceive.ToString())
+        Dim bytesIn As Double = e.BytesReceived
+        Dim totalBytes As Double = e.TotalBytesToReceive
         Dim percentage As Double = bytesIn / totalBytes * 100
 
-        If totalBytes > 0 Then My.Forms.MainFrm.oneFile.Value = Integer.Parse(Math.Truncate(percentage).ToString())
+        If totalBytes > 0 Then My.Forms.MainFrm.oneFile.Value = CInt(Math.Truncate(percentage))
     End Sub
 
     Private Sub client_DownloadCompleted(ByVal sender As Object, ByVal e As AsyncCompletedEventArgs)
