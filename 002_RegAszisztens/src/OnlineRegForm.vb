@@ -66,8 +66,8 @@ Public Class OnlineRegForm
             If regCounter < MainFrm.countOfReg Then
               Dim msg As Integer = MsgBox("Szeretné folytatni a regisztrációt?", MsgBoxStyle.YesNo, "Figyelem!")
 
-              ' 6 is the Yes result; any other answer ends the loop.
-              If msg <> 6 Then ' Ha a user nem választotta az Igen gombot...
+              ' Any answer but Yes ends the loop.
+              If msg <> MsgBoxResult.Yes Then ' Ha a user nem választotta az Igen gombot...
                 LogMod.Log("A user megszakította a regisztrációs folyamatot.", False)
                 MainFrm.loggedIn = False
                 Exit For

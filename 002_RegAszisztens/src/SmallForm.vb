@@ -40,8 +40,8 @@ Public Class SmallForm
 
         'Megerősítés kérése a felhasználótól
         mb = MsgBox("Valóban szeretné törölni a '" & "AP" & apCodeLabel.Text & "' kódú '" & materialLabel.Text & "' nevű tananyag regisztrációját? FIGYELEM! A programot újra kell majd regisztrálni a működéshez!", MsgBoxStyle.YesNo, "Törlés megerősítése...")
-        ' 6 is MsgBoxResult.Yes; any other answer leaves the files and this window untouched.
-        If mb = 6 Then
+        ' Any answer but Yes leaves the files and this window untouched.
+        If mb = MsgBoxResult.Yes Then
             LogMod.Log("A felhasználó törli a " & apCodeLabel.Text & " anyag regisztrációját:", False)
 
             'Az ini állomány törlése...
