@@ -65,8 +65,8 @@ Public Class MainFrm
                     Dim name As String
                     Dim apCode As String
                     For Each name In regKey.GetValueNames()
-                        apCode = name.ToString
-                        name = findNameOfTask(name.ToString)
+                        apCode = name
+                        name = findNameOfTask(name)
                         'A prg adatok tárolása
                         licenc(recordsCount)._prgApCode = apCode
                         licenc(recordsCount)._prgPath = regKey.GetValue(apCode)
@@ -262,7 +262,7 @@ Public Class MainFrm
     End Function
 
     Private Sub PrgList_CellMouseClick(ByVal sender As System.Object, ByVal e As System.Windows.Forms.DataGridViewCellMouseEventArgs) Handles PrgList.CellMouseClick 'kiválasztott sor indexének tárolása
-        actSelectRowIndex = PrgList.CurrentRow.Index.ToString
+        actSelectRowIndex = PrgList.CurrentRow.Index
     End Sub
 
     Private Sub PrgList_CellMouseDoubleClick(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellMouseEventArgs) Handles PrgList.CellMouseDoubleClick
@@ -457,7 +457,7 @@ Public Class MainFrm
                     MsgBox("A megadott fájl tartalma nem megfelelő vagy sérült!", MsgBoxStyle.Critical, "Hibás fájl...")
                 Else
                     Log("Található <regAndData> teg.", False)
-                    XmlContent = asciiCode.setToText(doc.InnerText.ToString)
+                    XmlContent = asciiCode.setToText(doc.InnerText)
                     Log("Dekódoltuk az XML tartalmát.", False)
                     'Az XML beolvasása dekódolás utáyn
                     doc.LoadXml(XmlContent)
@@ -502,7 +502,7 @@ Public Class MainFrm
                                     MsgBox("A megadott fájl tartalma nem megfelelő vagy sérült!", MsgBoxStyle.Critical, "Hibás fájl...")
                                 Else
                                     Log("A regTime beolvasva.", False)
-                                    regTime = doc.SelectSingleNode("regDataAnswer/regTime").InnerText.ToString
+                                    regTime = doc.SelectSingleNode("regDataAnswer/regTime").InnerText
                                     'Programok regisztálásának lekérdezése
                                     'Az összes <prgReg> teg vizsálata
                                     xmlXpath = doc.SelectNodes("regDataAnswer/prgReg")

@@ -50,7 +50,7 @@ Public Class offlineRegForm
             eMail.BackColor = Drawing.Color.Red
             Exit Sub
         End If
-        If CType(emailaddresscheck(eMail.Text), Boolean) = False Then
+        If emailaddresscheck(eMail.Text) = False Then
             LogMod.Log("A megadott e-mail cím formátuma nem megfelelő!", False)
             MsgBox("A megadott e-mail cím formátuma nem megfelelő! Kérem javítsa!", MsgBoxStyle.Critical, "Helytelen formátum...")
             eMail.Select()
