@@ -37,8 +37,6 @@ Public Class OnlineRegForm
 
       Dim regCounter As Integer = 0
       Dim i As Integer
-      Dim loggedOnlineUser As String
-      Dim loggedOnlinePW As String
 
       For i = 0 To MainFrm.licenc.Length - 1
         apCodeLabel.Text = MainFrm.licenc(i)._prgApCode
@@ -49,12 +47,10 @@ Public Class OnlineRegForm
         ProgressBar1.Update()
 
         If MainFrm.licenc(i)._prgLicenc = "Nincs regisztrálva" Then
-          LogMod.Log("Az AP kód: " + MainFrm.licenc(i)._prgApCode.ToString(), False)
+          LogMod.Log("Az AP kód: " + MainFrm.licenc(i)._prgApCode, False)
           regCounter += 1
-          loggedOnlineUser = OnlineReg.loggedUserName.ToString
-          loggedOnlinePW = OnlineReg.loggedUserPw.ToString
 
-          Dim sucessReg As Boolean = OnlineReg.onlineRegInDb(loggedOnlineUser, loggedOnlinePW, apCodeLabel.Text)
+          Dim sucessReg As Boolean = OnlineReg.onlineRegInDb(OnlineReg.loggedUserName, OnlineReg.loggedUserPw, apCodeLabel.Text)
           If sucessReg = False Then
             LogMod.Log("Nem sikerült a reg. (A sucessReg() fgv. FALSE értéket adott vissza)", False)
 
