@@ -282,7 +282,6 @@ Public Class MainFrm
 
     Public Function getRegPathFromAp(ByVal apCode As String) As String
         Log("getRegPathFromAp()", False)
-        Dim regPath As String = ""
         For prgCount = 0 To licenc.Length - 1
             If licenc(prgCount)._prgApCode = apCode Then
                 Return licenc(prgCount)._prgPath
@@ -424,7 +423,6 @@ Public Class MainFrm
         Log("Az offline. reg. befejezése gombra kattintott.", False)
         Dim XmlContent As String = ""
         Dim xmlXpath As Object
-        Dim xmlNode As String
         Dim openFileDlg As New OpenFileDialog
         Dim reqCode As String = ""
         Dim reqCodeVal As String = ""

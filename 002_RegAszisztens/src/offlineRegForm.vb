@@ -10,7 +10,6 @@ Public Class offlineRegForm
     Private Sub ForwardBtn_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ForwardBtn.Click
         Dim regDataXML As String
         Dim i As Integer
-        Dim j As Integer
         Dim wantSave As Integer
         Dim dlgSave As SaveFileDialog
         LogMod.Log("A 'Tovább' gombra kattintott.", False)
@@ -90,7 +89,6 @@ Public Class offlineRegForm
                     "<prgData>"
 
         'programLicenc összeállítása
-        j = 0
         For i = 0 To MainFrm.licenc.Length - 1
             If MainFrm.licenc(i)._prgLicenc = "Nincs regisztrálva" Then
                 regDataXML = regDataXML & "<apCode>" & System.Security.SecurityElement.Escape(MainFrm.licenc(i)._prgApCode) & "</apCode>"
