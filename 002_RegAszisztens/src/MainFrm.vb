@@ -219,8 +219,8 @@ Public Class MainFrm
                     extenstion = " (" & regExpireDate & "-ig)"
                 Else
                 End If
-                Dim licence() As String = {licenc(prgCount)._prgName, licenc(prgCount)._prgApCode, licenc(prgCount)._prgLicenc & extenstion}
-                PrgList.Rows.Add(licence)
+                Dim row() As String = {licenc(prgCount)._prgName, licenc(prgCount)._prgApCode, licenc(prgCount)._prgLicenc & extenstion}
+                PrgList.Rows.Add(row)
             Next
             PrgList.ClearSelection() 'minden kijelölés törlése
             PrgList.Rows(actSelectRowIndex).Selected = True 'a kiválasztott sor kijelölése
