@@ -9,7 +9,7 @@ done
 if [ -z "${DISPLAY:-}" ]; then
   n=90
   while [ -e /tmp/.X$n-lock ]; do n=$((n + 1)); done
-  Xvfb :$n -screen 0 1280x1024x24 -nolisten tcp >/dev/null 2>&1 &
+  Xvfb :$n -screen 0 1280x1024x24 -nolisten tcp -noreset >/dev/null 2>&1 &
   trap "kill $!" EXIT
   export DISPLAY=:$n
   sleep 2
